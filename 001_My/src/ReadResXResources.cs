@@ -108,36 +108,17 @@ internal static class ReadResXResources
     xml += "<value>";
     // The base64 value must stay unbroken. The pieces are joined with "+" and must not gain
     // whitespace or line breaks beyond what base64 decoding tolerates.
-    xml += "iVBORw0KGgoAAAANSUhEUgAAAcYAAADXCAIAAAAP/Wb0AAAAAXNSR0IArs4c6QAAAARnQU1BAACxjwv8" +
-           "YQUAAAAgY0hSTQAAeiYAAICEAAD6AAAAgOgAAHUwAADqYAAAOpgAABdwnLpRPAAAAAlwSFlzAAAOwQAA" +
-           "DsEBuJFr7QAAFQdJREFUeF7tnb+rXNUWx+/cROMvjIUQhYeVIlgIFiISCNgqGNKJaWzE1kYF5ZV2IkQt" +
-           "LbS1k/wPWkpIKcRCjYUSIUSCCPHt3PPevHHuzFnfc/baZ699zme4hImus/fan7X2Z/aZe3Nn9ffffx/w" +
-           "gAAEIAABFwJJqTwgAAEIQMCFwIHLKAwCAQhAAAJ3b/qhAAEIQAACXgRQqhdJxoEABCDAKZUegAAEIOBH" +
-           "gFOqH0tGggAEFk8ApS6+BQAAAQj4EUCpfiwZCQIQWDwBlLr4FgAABCDgRwCl+rFkJAhAYPEEUOriWwAA" +
-           "EICAHwGU6seSkSAAgcUTQKmLbwEAQAACfgRQqh9LRoIABBZPAKUuvgUAAAEI+BFAqX4sGQkCEFg8AZS6" +
-           "+BYAAAQg4EcApfqxZCQIQGDxBFDq4lsAABCAgB8BlOrHkpEgAIHFE0Cpi28BAEAAAn4EUKofS0aCAAQW" +
-           "TwClLr4FAAABCPgRQKl+LBmpl8Bff/1169atzZA7d+7cvHkz/Qk5CMyGAEqdTSlDL+Snn3564YUXzp49" +
-           "e+PGjXWi33333ZNPPnn+/Pnbt2+Hzp7kICATQKkyKgIzCPz2229nzpy59957r169ms6q6XCaDq0ff/zx" +
-           "wcFB8iwH1Qy0XBqLAEqNVQ89m9VBS7VL59Bnn312tVp98cUX586dS3q9dOnShQsXklLff/99fdURItsi" +
-           "H4HYonJoaVsuqjDmYg+bUmpazsWLF5NAX3vttQcffDC59emnn37iiScODw8vX75sLjZUAEoNVY5oyaDU" +
-           "aBVR82lOqZ999llS6uOPP37ixIn0JP2ZHg8//PD169fVNceIQ6kx6hA0C5QatDBmWs0p9Ztvvjl58mSS" +
-           "6ebjmWeeae57UyjVbM4lB6DUVqt/XKmdqsKu59q1aw899FCX5OnTp7snr7/+etiE9/FEqWFLFiGxuDsw" +
-           "Ap3IOayVmnZ+2uTpXjr9l8hH1/SN/qeeeiple//997/99tvdjf/nn38eFvIa6ZZbUWrYkkVIDKVGqMKY" +
-           "HJI9095Of6adv/nViTXI15Z9vv766zfffPOTTz5JP6b67rvvfvDBB7/++mu3+CAJb6axE2z3AjamYFyz" +
-           "DAI0R6t13jyldiLoTlWtride3p1Su5euTY2i1Hi1CpQROzBQMQalsvO9VHb7IIb9wau7It2xQYDsCHl+" +
-           "Q6HUVmvKgbRW5VBqLfJNzItSmyjTjiRRaq3KodRa5JuYF6U2USaUGqhMKDVQMeKlglLj1UTLiFOqxsk/" +
-           "CqX6M53RiCi11WKi1FqVQ6m1yDcxL0ptokzc+AcqE0oNVIx4qaDUeDXRMuKUqnHyj0Kp/kxnNCJKbbWY" +
-           "KLVW5VBqLfJNzItSmygTN/6ByoRSAxUjXiooNV5NtIw4pWqc/KNQqj/TGY2IUlstJkqtVTmUWot8E/Oi" +
-           "1CbKxI1/oDKh1EDFiJcKSo1XEy0jTqkaJ/8olOrPdEYjotRWi4lSa1UOpdYi38S8KLWJMnHjH6hMKDVQ" +
-           "MeKlglLj1UTLiFOqxsk/CqX6M53RiCi11WKi1FqVQ6m1yDcxL0ptokzc+AcqE0oNVIx4qaDUeDXRMuKU" +
-           "qnHyj0Kp/kxnNCJKbbWYKLVW5VBqLfJNzItSmyjTHG78//jjj6tXr145ely/fv3OnTuNokepjRZumrRR" +
-           "6jSc/Wdp7pT6zjvvnDp16p6jx+nTpy9evPj777/7cyk/Ikotz7jhGVBqq8VrTqnnz59frVYPPPDAI488" +
-           "kp6kz3N++eWX//zzz+YKgFKbK9mUCaPUKWl7ztWiUpNGX3nllWvXrn344YfJqum4+u2333pCmWQslDoJ" +
-           "5lYnQamtVq5RpaazaiKe3ks9c+ZMMuxHH33UXAFQanMlmzJhlDolbc+5mlZqut9//vnnk1LTcdUTyiRj" +
-           "oRSJMLc6CUpttXJNK/X7779P76geHh5evny5uQKg1OZKNmXCKHVK2p5zNarUF1988dKlS2fPnk1H1Mce" +
-           "KaDUmDw0eNzSh+9Zgd4Wm8sGbDTLn4fBMsu5RYgjKapWYmHDj3yA3SPXKXbAtL5D5Yw8VHvfpb0G5tcv" +
-           "gBlcBRA7mBkEhZ2M2q6b3PfdmMOdeMTBgM/6Lkuf4Kk20IJd/9pfWvPbB9yjyvZ1d5h7e77ELtf8PbX8W0" +
-           "M7wAAAAASUVORK5CYII=" +
+    xml += "iVBORw0KGgoAAAANSUhEUgAAAcYAAADXCAIAAAAP/Wb0AAACRElEQVR42u3UIQEAAAzDsPk3vZk4OEgk" +
+           "FDQF4EgkALBUAEsFsFQALBXAUgEsFcBSAbBUAEsFsFQALBXAUgEsFcBSAbBUAEsFsFQALBXAUgEsFcBS" +
+           "AbBUAEsFsFQALBXAUgEsFcBSAbBUAEsFsFQALBXAUgEsFcBSAbBUAEsFsFQALBXAUgEsFcBSAbBUAEsF" +
+           "sFQALBXAUgEsFcBSAbBUAEsFsFQASwXAUgEsFcBSAbBUAEsFsFQASwXAUgEsFcBSAbBUAEsFsFQASwXA" +
+           "UgEsFcBSAbBUAEsFsFQASwXAUgEsFcBSAbBUAEsFsFQASwXAUgEsFcBSAbBUAEsFsFQASwXAUgEsFcBS" +
+           "AbBUAEsFsFQASwXAUgEsFcBSAbBUAEsFsFQASwXAUgEsFcBSASwVAEsFsFQASwXAUgEsFcBSASwVAEsF" +
+           "sFQASwXAUgEsFcBSASwVAEsFsFQASwXAUgEsFcBSASwVAEsFsFQASwXAUgEsFcBSASwVAEsFsFQASwXA" +
+           "UgEsFcBSASwVAEsFsFQASwXAUgEsFcBSASwVAEsFsFQASwXAUgEsFcBSASwVAEsFsFQASwWwVAAsFcBS" +
+           "ASwVAEsFsFQASwWwVAAsFcBSASwVAEsFsFQASwWwVAAsFcBSASwVAEsFsFQASwWwVAAsFcBSASwVAEsF" +
+           "sFQASwWwVAAsFcBSASwVAEsFsFQASwWwVAAsFcBSASwVAEsFsFQASwWwVAAsFcBSASwVAEsFsFQASwWw" +
+           "VAAsFcBSASwVwFIBsFSAVwYQaqjgGY/nYwAAAABJRU5ErkJggg==" +
            "</value>";
     // The closing data and root tags must follow the value, or the XML is malformed and the reader
     // throws.

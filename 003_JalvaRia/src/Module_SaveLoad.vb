@@ -18,8 +18,8 @@ Module Module_SaveLoad
 
 	Friend Sub InitPlatformData()
 		Select Case Environment.OSVersion.Platform
-			' Windows platforms make no assignment; only other platforms clear the flag.
-			Case PlatformID.Win32NT, PlatformID.Win32S, PlatformID.Win32Windows, PlatformID.WinCE
+			' Windows platforms set the flag; all other platforms clear it.
+			Case PlatformID.Win32NT, PlatformID.Win32S, PlatformID.Win32Windows, PlatformID.WinCE : OperatingSystemIsWindows = True
 			Case Else : OperatingSystemIsWindows = False
 		End Select
 		If OperatingSystemIsWindows AndAlso Environment.OSVersion.Version.Major <= 6 Then OperatingSystemIs_XP_or_Vista = True
