@@ -52,17 +52,17 @@ Module Module_Compiler
 		Next
 
 		Dim Level As OptimizationLevel = If(o.CheckBox_OptionOptimize.Checked, OptimizationLevel.Release, OptimizationLevel.Debug)
-		Dim AssemblyName As String = "Script_" & Now.Ticks
+		Dim ScriptName As String = "Script_" & Now.Ticks
 		Dim Comp As Compilation
 		If IsVB Then
 			Dim Options As New VisualBasicCompilationOptions(OutputKind.WindowsApplication,
 				globalImports:=GlobalImports_VB.Select(Function(s) GlobalImport.Parse(s)), rootNamespace:="",
 				optionStrict:=If(o.CheckBox_OptionStrict.Checked, OptionStrict.On, OptionStrict.Off),
 				optionExplicit:=o.CheckBox_OptionExplicit.Checked, optimizationLevel:=Level)
-			Comp = VisualBasicCompilation.Create(AssemblyName, Sources.Select(Function(s) VisualBasicSyntaxTree.ParseText(SourceText.From(s.Value, Encoding.UTF8), path:=s.Key)), Refs, Options)
+			Comp = VisualBasicCompilation.Create(ScriptName, Sources.Select(Function(s) VisualBasicSyntaxTree.ParseText(SourceText.From(s.Value, Encoding.UTF8), path:=s.Key)), Refs, Options)
 		Else
 			Dim Options As New CSharpCompilationOptions(OutputKind.WindowsApplication, optimizationLevel:=Level)
-			Comp = CSharpCompilation.Create(AssemblyName, Sources.Select(Function(s) CSharpSyntaxTree.ParseText(SourceText.From(s.Value, Encoding.UTF8), path:=s.Key)), Refs, Options)
+			Comp = CSharpCompilation.Create(ScriptName, Sources.Select(Function(s) CSharpSyntaxTree.ParseText(SourceText.From(s.Value, Encoding.UTF8), path:=s.Key)), Refs, Options)
 		End If
 
 		Dim pe As New MemoryStream
@@ -71,7 +71,8 @@ Module Module_Compiler
 
 		' Warnings have levels 1 to 4, so level 0 shows none.
 		For Each d As Diagnostic In Result.Diagnostics
-			Dim Line As String = Path.GetFileName(d.Location.GetLineSpan.Path) & "(" & (d.Location.GetLineSpan.StartLinePosition.Line + 1) & "): " & d.Id & " " & d.GetMessage()
+			Dim Span As FileLinePositionSpan = d.Location.GetLineSpan
+			Dim Line As String = Path.GetFileName(Span.Path) & "(" & (Span.StartLinePosition.Line + 1) & "): " & d.Id & " " & d.GetMessage()
 			If d.Severity = DiagnosticSeverity.Error Then
 				Output_Write(Line, o.Label_Errors.BackColor)
 			ElseIf d.Severity = DiagnosticSeverity.Warning AndAlso d.WarningLevel <= Val_Int(o.ComboBox_WarningLevel.Text) Then
