@@ -11,6 +11,8 @@ Public Class Form_Main
 	Friend PictureBox1 As New PictureBox
 	Friend RichTextBox_Output As New RichTextBox
 
+	Private Const ScriptFilter As String = "Scripts (*.vb;*.cs)|*.vb;*.cs"
+
 	Public Sub New()
 		InitializeComponents()
 	End Sub
@@ -71,14 +73,14 @@ Public Class Form_Main
 	' ==============================================================================================================================================
 
 	Private Sub Menu_Open_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Menu_Open.Click
-		Using d As New OpenFileDialog With {.Filter = "Scripts (*.vb;*.cs)|*.vb;*.cs"}
+		Using d As New OpenFileDialog With {.Filter = ScriptFilter}
 			If d.ShowDialog(Me) = DialogResult.OK Then Editor_LoadFile(d.FileName)
 		End Using
 	End Sub
 
 	Private Sub Menu_Save_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Menu_Save.Click
 		If Editor_FileName = "" Then
-			Using d As New SaveFileDialog With {.Filter = "Scripts (*.vb;*.cs)|*.vb;*.cs"}
+			Using d As New SaveFileDialog With {.Filter = ScriptFilter}
 				If d.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
 				Editor_FileName = d.FileName
 			End Using
