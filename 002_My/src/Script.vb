@@ -93,9 +93,9 @@ Module Script
 
 
     Sub Form1_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Form1.Closing
+        StopThread()
         SendEmptyDataString()
         timeEndPeriod (1)
-        StopThread()
     End Sub
 
 
@@ -330,6 +330,7 @@ Module Script
 
     Sub StopThread()
         WorkerThread.Abort()
+        WorkerThread.Join()
     End Sub
 
     Sub ExecuteThread()
@@ -379,6 +380,7 @@ Module Script
     End Sub
 
     Sub DisableControls()
+        If Form1.InvokeRequired Then Form1.Invoke (New MethodInvoker (AddressOf DisableControls)) : Exit Sub
         Button1.Enabled = False
         Button2.Enabled = False
         Button3.Enabled = False
@@ -388,6 +390,7 @@ Module Script
 
 
     Sub EnableControls()
+        If Form1.InvokeRequired Then Form1.Invoke (New MethodInvoker (AddressOf EnableControls)) : Exit Sub
         Button1.Enabled = True
         Button2.Enabled = True
         Button3.Enabled = True
@@ -399,7 +402,7 @@ Module Script
         DisableControls()
         SendEmptyDataString ()
         EnableControls()
-        Form1.Invalidate ()
+        Form1.Invoke (New MethodInvoker (AddressOf Form1.Invalidate))
     End Sub
 
 
@@ -409,6 +412,7 @@ Module Script
         Dim       DataString  As String = ""
 
         '=== Collect data ========================================================
+        Form1.Invoke (New MethodInvoker (Sub()
         For j As Integer = 0 To NumRele - 1
             '=== Reset all ON =====================================================
             With LabelArray(j)
@@ -424,13 +428,14 @@ Module Script
                 End If
             End With
         Next
+        End Sub))
 
         SendDataString (DataString)
         ' Holds the outputs 1 s, then clears every bit.
         DisableLastRele ()
         EnableControls()
 
-        Form1.Invalidate ()
+        Form1.Invoke (New MethodInvoker (AddressOf Form1.Invalidate))
     End Sub
 
 
@@ -438,6 +443,7 @@ Module Script
         DisableControls()
 
         Dim CountArmed     As Integer = 0
+        Form1.Invoke (New MethodInvoker (Sub()
         For j As Integer = 0 To NumRele - 1
             '=== Reset all ON =====================================================
             With LabelArray(j)
@@ -448,6 +454,7 @@ Module Script
                 End If
             End With
         Next
+        End Sub))
 
 
         Dim DelayStart As Single = TrackBar1.Value
@@ -464,6 +471,7 @@ Module Script
         For i As Integer = 1 To CountArmed
 
             DataString = ""
+            Form1.Invoke (New MethodInvoker (Sub()
             For j As Integer = 0 To NumRele - 1
                 With LabelArray(j)
                     If  .BackColor  = ColorON    then .BackColor = ColorUsed
@@ -481,6 +489,7 @@ Module Script
 
                 End With
             Next
+            End Sub))
 
             ' Pads with zeros after the exit point so every frame is NumRele bits long.
             DataString = DataString + StrDup (NumRele - DataString.Length, "0")
@@ -495,7 +504,7 @@ Module Script
 
         DisableLastRele ()
         EnableControls()
-        Form1.Invalidate ()
+        Form1.Invoke (New MethodInvoker (AddressOf Form1.Invalidate))
     End Sub
 
     ''' <summary>
@@ -527,12 +536,14 @@ Module Script
         WaitWithWatchDog (1000)
 
         Dim DataString As String = ""
+        Form1.Invoke (New MethodInvoker (Sub()
         For j As Integer = 0 To NumRele - 1
             With LabelArray(j)
                 If .BackColor   = ColorON    then .BackColor = ColorUsed
             End With
             DataString  = DataString  + "0"
         Next
+        End Sub))
 
         SendDataString (DataString)
     End Sub
@@ -542,20 +553,24 @@ Module Script
         Dim       DataString  As String = ""
 
         '=== Reset all ========================================================
+        Form1.Invoke (New MethodInvoker (Sub()
         For j As Integer = 0 To NumRele - 1
             With LabelArray(j)
                 .BackColor = ColorUnused
             End With
             DataString  = DataString  + "0"
         Next
+        End Sub))
 
         SendDataString ( DataString )
     End Sub
 
 
     Sub SendDataString ( ByVal DataString As String )
+        Form1.Invoke (New MethodInvoker (Sub()
         Label1.Text = "Data bits: " & DataString
         Form1.Refresh ()
+        End Sub))
 
         ' Store stays low while shifting so the outputs hold their old state until the store edge
         ' below latches the whole frame at once.
