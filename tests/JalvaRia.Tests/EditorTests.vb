@@ -10,6 +10,13 @@ Public Module TestStart
 	''' </summary>
 	Friend Function StartAsNewUser() As Form_Main
 		File_KillFile(Path.Combine(Application.StartupPath, "JalvaRia_UserOptions.txt"))
+		Return Start()
+	End Function
+
+	''' <summary>
+	''' Starts a fresh main window and options dialog, which load the options file if there is one.
+	''' </summary>
+	Friend Function Start() As Form_Main
 		Global.JalvaRia.My.Forms.Form_Main = Nothing
 		Global.JalvaRia.My.Forms.Form_Options = Nothing
 		Editor_FileName = ""
@@ -51,12 +58,8 @@ Public Class EditorTests
 		f.Close()
 
 		' Second start: a fresh main window and options dialog load what the first one saved.
-		Global.JalvaRia.My.Forms.Form_Main = Nothing
-		Global.JalvaRia.My.Forms.Form_Options = Nothing
-		Editor_FileName = ""
 		CustomColors = Nothing
-		f = Global.JalvaRia.My.Forms.Form_Main
-		f.Show()
+		f = Start()
 		o = Global.JalvaRia.My.Forms.Form_Options
 		Assert.Equal(New Rectangle(30, 40, 600, 420), f.Bounds)
 		Assert.Equal(333, f.SplitContainer1.SplitterDistance)
