@@ -116,11 +116,11 @@ Module Script
         Command = "SEQUENCE"
     End Sub
 
-    Sub TrackBar1_MouseDown(ByVal sender As Object, ByVal e As EventArgs) Handles TrackBar1.ValueChanged
+    Sub TrackBar1_ValueChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TrackBar1.ValueChanged
         If Command <> "" Then Exit Sub
         Label1.Text = "Progress initial time = " & SpeedToString (TrackBar1.Value)
     End Sub
-    Sub TrackBar2_MouseDown(ByVal sender As Object, ByVal e As EventArgs) Handles TrackBar2.ValueChanged
+    Sub TrackBar2_ValueChanged(ByVal sender As Object, ByVal e As EventArgs) Handles TrackBar2.ValueChanged
         If Command <> "" Then Exit Sub
         Label1.Text = "Progress final time = " & SpeedToString (TrackBar2.Value)
     End Sub
