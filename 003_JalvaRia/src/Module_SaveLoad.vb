@@ -237,15 +237,14 @@ Module Module_SaveLoad
 		' The previous flag is restored rather than set to True, so a call made during
 		' LoadUserOptions keeps events off. The first exact match wins; no match leaves the
 		' selection unchanged.
-		Dim eee As Boolean = EventsAreEnabled : EventsAreEnabled = False
+		Dim OldEventsAreEnabled As Boolean = EventsAreEnabled : EventsAreEnabled = False
 		If str = Nothing Then str = ""
 		With combo
 			For n As Integer = 0 To .Items.Count - 1
-				Dim Stmp As String : Stmp = .Items.Item(n).ToString
-				If Stmp = str Then .SelectedIndex = n : Exit For
+				If .Items.Item(n).ToString = str Then .SelectedIndex = n : Exit For
 			Next
 		End With
-		EventsAreEnabled = eee
+		EventsAreEnabled = OldEventsAreEnabled
 	End Sub
 
 	' ==============================================================================================================================================
