@@ -12,8 +12,6 @@ internal static class ReadResXResources
     // path.
     ResXResourceReader resxReader = ResXResourceReader.FromFileContents(ResStr());
 
-    IDictionaryEnumerator e = resxReader.GetEnumerator();
-
     foreach (DictionaryEntry res in resxReader)
     {
       // The resource text holds exactly one data entry, so this runs once. A value that is not a
