@@ -13,8 +13,7 @@ namespace My {
         internal static MyComputer Computer {
             [System.Diagnostics.DebuggerHidden()]
             get {
-                MyComputer tmp = m_ComputerObjectProvider.GetInstance;
-                return tmp;
+                return m_ComputerObjectProvider.GetInstance;
             }
         }
 
@@ -24,8 +23,7 @@ namespace My {
         internal static MyApplication Application {
             [System.Diagnostics.DebuggerHidden()]
             get {
-                MyApplication tmp = m_AppObjectProvider.GetInstance;
-                return tmp;
+                return m_AppObjectProvider.GetInstance;
             }
         }
 
@@ -35,8 +33,7 @@ namespace My {
         internal static Microsoft.VisualBasic.ApplicationServices.User User {
             [System.Diagnostics.DebuggerHidden()]
             get {
-                Microsoft.VisualBasic.ApplicationServices.User tmp = m_UserObjectProvider.GetInstance;
-                return tmp;
+                return m_UserObjectProvider.GetInstance;
             }
         }
         
@@ -46,8 +43,7 @@ namespace My {
         internal static MyWebServices WebServices {
             [System.Diagnostics.DebuggerHidden()]
             get {
-                MyWebServices tmp = m_MyWebServicesObjectProvider.GetInstance;
-                return tmp;
+                return m_MyWebServicesObjectProvider.GetInstance;
             }
         }
         
